@@ -1,0 +1,63 @@
+' Runs myPhoto through its own entry point with typed commands on standard input, HOME in a new folder.
+' One class, as the tests share the console.
+Public Class AppTests
+    Implements IDisposable
+    Private ReadOnly home As String = Directory.CreateTempSubdirectory().FullName
+    Private ReadOnly album As String = Path.Combine(home, "Pictures", "myPictureAlbum")
+    Private ReadOnly cameras As String = Path.Combine(home, "cameras")
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("HOME", home)
+        Environment.SetEnvironmentVariable("CAMERA_DIR", Nothing)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(home, True)
+    End Sub
+
+    Private Function Run(ParamArray commands As String()) As String()
+        Dim output As New StringWriter
+        Console.SetIn(New StringReader(String.Join(vbLf, commands)))
+        Console.SetOut(output)
+        myPhoto.App.Main()
+        Return output.ToString().Split(vbLf).Select(Function(line) line.Trim()).ToArray()
+    End Function
+
+    ' a.png of 3 bytes and b.png of 5, so that each shows by its size.
+    Private Sub WriteTwoImages(folder As String)
+        Directory.CreateDirectory(folder)
+        File.WriteAllBytes(Path.Combine(folder, "a.png"), New Byte(2) {})
+        File.WriteAllBytes(Path.Combine(folder, "b.png"), New Byte(4) {})
+    End Sub
+
+    Private Sub UseTwoCameras()
+        WriteTwoImages(cameras)
+        Environment.SetEnvironmentVariable("CAMERA_DIR", cameras)
+    End Sub
+
+    <Fact>
+    Public Sub StartListsTheCamerasAndSelectsTheFirst()
+        UseTwoCameras()
+        Dim lines = Run("show")
+        Assert.Contains("ComboBox ComboBox1 [a | b] selected 0", lines)
+        Assert.Contains("Button cameraButton", lines)
+    End Sub
+
+    <Fact>
+    Public Sub StartWithoutCameraDisablesTheShutter()
+        Dim lines = Run("show")
+        Assert.Contains("カメラが装備されておりません。", lines)
+        Assert.Contains("Button cameraButton (disabled)", lines)
+    End Sub
+
+    <Fact>
+    Public Sub PhotoFromTheSecondCameraIsSavedInTheAlbum()
+        UseTwoCameras()
+        Dim lines = Run("show", "select ComboBox1 1", "click cameraButton", "show")
+        Dim photo = Assert.Single(Directory.GetFiles(album))
+        Assert.Matches("^\d{4}年\d\d月\d\d日\d\d時\d\d分\d\d秒\.png$", Path.GetFileName(photo))
+        Assert.Equal(File.ReadAllBytes(Path.Combine(cameras, "b.png")), File.ReadAllBytes(photo))
+        Assert.Contains("保存しました。", lines)
+        Assert.Equal("Button ichiranButton", lines.Last(Function(line) line.StartsWith("Button ichiranButton")))
+    End Sub
+End Class
