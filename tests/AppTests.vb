@@ -60,4 +60,13 @@ Public Class AppTests
         Assert.Contains("保存しました。", lines)
         Assert.Equal("Button ichiranButton", lines.Last(Function(line) line.StartsWith("Button ichiranButton")))
     End Sub
+
+    <Fact>
+    Public Sub SettingsPaneShowsThePrivacyPolicy()
+        Dim policy = XElement.Load(Path.Combine(AppContext.BaseDirectory, "PrivacyPolicy.xml"))
+        Dim lines = Run("settings", "settings", "settings プライバシーポリシー", "show")
+        Assert.Equal(3, lines.Count(Function(line) line = "プライバシーポリシー"))
+        Assert.Contains("TextBlock titleTextBlock " & policy.Element("Title").Value, lines)
+        Assert.Contains("TextBlock privacyPolicyTextBlock " & policy.Element("Contents").Value, lines)
+    End Sub
 End Class
