@@ -65,7 +65,7 @@ Partial Public NotInheritable Class MainPage
 
     Private Async Sub DataShow()
         Try
-            Dim myAlbum = Await KnownFolders.PicturesLibrary.CreateFolderAsync("PhotoAlbum", CreationCollisionOption.OpenIfExists)
+            Dim myAlbum = Await KnownFolders.PicturesLibrary.CreateFolderAsync("myPictureAlbum", CreationCollisionOption.OpenIfExists)
             Dim myPictureFiles = Await myAlbum.GetFilesAsync
             ' The list button is enabled only when the album already holds photos.
             If myPictureFiles.Count > 0 Then

@@ -62,6 +62,40 @@ Public Class AppTests
     End Sub
 
     <Fact>
+    Public Sub StartWithPhotosInTheAlbumEnablesTheList()
+        WriteTwoImages(album)
+        Assert.Contains("Button ichiranButton", Run("show"))
+    End Sub
+
+    <Fact>
+    Public Sub DeletingTheShownPhotoKeepsTheOthers()
+        WriteTwoImages(album)
+        Dim lines = Run("click ichiranButton", "show", "select FlipView1 1", "click 削除", "show")
+        Assert.Contains("FlipView FlipView1 [画像名=3 bytes | 画像名=5 bytes] selected 0", lines)
+        Assert.DoesNotContain(lines, Function(line) line.StartsWith("ComboBox"))
+        Assert.Contains("削除しました。", lines)
+        Assert.Contains("FlipView FlipView1 [画像名=3 bytes] selected 0", lines)
+        Assert.Equal("a.png", Path.GetFileName(Assert.Single(Directory.GetFiles(album))))
+    End Sub
+
+    <Fact>
+    Public Sub DeletingTheLastPhotoEmptiesTheView()
+        WriteTwoImages(album)
+        Dim lines = Run("click ichiranButton", "click 削除", "click 削除", "show")
+        Assert.Contains("表示するデータはありません。戻ってください。", lines)
+        Assert.Contains("FlipView FlipView1 [] selected -1", lines)
+        Assert.Empty(Directory.GetFiles(album))
+    End Sub
+
+    <Fact>
+    Public Sub BackHidesTheAlbumAndShowsTheCameras()
+        WriteTwoImages(album)
+        Dim lines = Run("click ichiranButton", "click backButton", "show")
+        Assert.DoesNotContain("Frame myFrame", lines)
+        Assert.Contains("ComboBox ComboBox1 [] selected -1", lines)
+    End Sub
+
+    <Fact>
     Public Sub SettingsPaneShowsThePrivacyPolicy()
         Dim policy = XElement.Load(Path.Combine(AppContext.BaseDirectory, "PrivacyPolicy.xml"))
         Dim lines = Run("settings", "settings", "settings プライバシーポリシー", "show")
