@@ -50,7 +50,9 @@ Public NotInheritable Class DataIchiranShowPage : Inherits Page
                 For Each item In myPictureFiles
                     ' ファイルから画像を読み込んだImageのSetSource
                     Dim imageBitmap As New BitmapImage()
-                    imageBitmap.SetSource(Await item.OpenReadAsync)
+                    Using fileStream = Await item.OpenReadAsync
+                        imageBitmap.SetSource(fileStream)
+                    End Using
                     listView.Add(New ImageInfo() With {
                         .画像名 = imageBitmap
                         })

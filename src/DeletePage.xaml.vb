@@ -45,6 +45,7 @@ Public NotInheritable Class DeletePage
             Dim myPhoto As New BitmapImage
             Dim fileStream As Streams.IRandomAccessStreamWithContentType = Await myPictureFile.OpenReadAsync()
             myPhoto.SetSource(fileStream) ' ファイルのストリームをビットマップに入力する.
+            fileStream.Dispose()
             ' The extension is dropped, so "cat.jpg" shows as "cat".
             data.Add(New DeleteInfo() With {.削除画像名 = myPhoto, .ファイル名 = Path.GetFileNameWithoutExtension(myPictureFile.Path)})
         Next

@@ -100,6 +100,7 @@ Partial Public NotInheritable Class MainPage
     Private Async Sub ComboBox1_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles ComboBox1.SelectionChanged
         Try
             cameraNo = ComboBox1.SelectedIndex
+            If myMediaCapture IsNot Nothing Then myMediaCapture.Dispose()
             myMediaCapture = New MediaCapture
             ' The combo box items were added in the same order as myCamera, so the selected
             ' index picks the matching device Id.
@@ -107,9 +108,10 @@ Partial Public NotInheritable Class MainPage
             CaptureElement1.Source = myMediaCapture
             Await myMediaCapture.StartPreviewAsync
             ' The shutter is enabled only after the preview has started; a failed
-            ' initialization leaves it as it was.
+            ' initialization is reported and disables it.
             cameraButton.IsEnabled = True
         Catch
+            Call ErrorShow()
 
         End Try
 
@@ -120,9 +122,9 @@ Partial Public NotInheritable Class MainPage
         MediaElement1.Play()
         Dim myAlbum = Await KnownFolders.PicturesLibrary.CreateFolderAsync("myPictureAlbum", CreationCollisionOption.OpenIfExists)
         Dim a = myAlbum
-        ' CreateFileAsync without a collision option fails if the name exists, so a second
-        ' shot within the same second does not save.
-        Dim file = Await a.CreateFileAsync(DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png")
+        ' GenerateUniqueName gives a second shot within the same second a name of its own,
+        ' so that it saves too.
+        Dim file = Await a.CreateFileAsync(DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png", CreationCollisionOption.GenerateUniqueName)
         Dim myfile = file
         saveImageFileName = DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png"
         Dim ss As New ImageEncodingProperties

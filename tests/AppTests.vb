@@ -62,6 +62,23 @@ Public Class AppTests
     End Sub
 
     <Fact>
+    Public Sub TwoShotsInOneSecondAreBothSaved()
+        UseTwoCameras()
+        Dim lines = Run("click cameraButton", "click cameraButton")
+        Assert.Equal(2, lines.Count(Function(line) line = "保存しました。"))
+        Assert.Equal(2, Directory.GetFiles(album).Length)
+    End Sub
+
+    <Fact>
+    Public Sub SwitchingToACameraThatFailsReportsItAndDisablesTheShutter()
+        UseTwoCameras()
+        File.CreateSymbolicLink(Path.Combine(cameras, "c.png"), Path.Combine(cameras, "unplugged"))
+        Dim lines = Run("select ComboBox1 2", "show")
+        Assert.Contains("カメラが装備されておりません。", lines)
+        Assert.Contains("Button cameraButton (disabled)", lines)
+    End Sub
+
+    <Fact>
     Public Sub StartWithPhotosInTheAlbumEnablesTheList()
         WriteTwoImages(album)
         Assert.Contains("Button ichiranButton", Run("show"))

@@ -35,12 +35,15 @@ Namespace Windows.Media.Capture
     End Class
 
     Public Class MediaCapture
+        Implements IDisposable
         Private camera As String
 
+        ' Fails for a camera that is not listed, or whose file can't be opened, as one unplugged since it was listed.
         Public Function InitializeAsync(settings As MediaCaptureInitializationSettings) As Task
             If Not DeviceInformation.FindAllAsync(DeviceClass.VideoCapture).Result.Any(Function(d) d.Id = settings.VideoDeviceId) Then
                 Throw New InvalidOperationException("no camera " & settings.VideoDeviceId)
             End If
+            File.OpenRead(settings.VideoDeviceId).Dispose()
             camera = settings.VideoDeviceId
             Return Task.CompletedTask
         End Function
@@ -54,6 +57,11 @@ Namespace Windows.Media.Capture
             System.IO.File.Copy(camera, file.Path, True)
             Return Task.CompletedTask
         End Function
+
+        ' Lets go of the camera; a photo after this fails.
+        Public Sub Dispose() Implements IDisposable.Dispose
+            camera = Nothing
+        End Sub
     End Class
 End Namespace
 

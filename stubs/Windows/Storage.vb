@@ -3,6 +3,7 @@ Namespace Windows.Storage
 
     Public Enum CreationCollisionOption
         OpenIfExists
+        GenerateUniqueName
     End Enum
 
     Public Class KnownFolders
@@ -25,9 +26,15 @@ Namespace Windows.Storage
             Return Task.FromResult(New StorageFolder(Directory.CreateDirectory(Path.Combine(folderPath, desiredName)).FullName))
         End Function
 
-        ' Fails when the name exists, as Windows does.
-        Public Function CreateFileAsync(desiredName As String) As Task(Of StorageFile)
+        ' With GenerateUniqueName, " (2)", " (3)" and so on go before the extension of a name that exists;
+        ' with another option, it fails when the name exists, as Windows does.
+        Public Function CreateFileAsync(desiredName As String, options As CreationCollisionOption) As Task(Of StorageFile)
             Dim filePath = Path.Combine(folderPath, desiredName)
+            Dim number = 1
+            Do While options = CreationCollisionOption.GenerateUniqueName AndAlso File.Exists(filePath)
+                number += 1
+                filePath = Path.Combine(folderPath, $"{Path.GetFileNameWithoutExtension(desiredName)} ({number}){Path.GetExtension(desiredName)}")
+            Loop
             File.Open(filePath, FileMode.CreateNew).Dispose()
             Return Task.FromResult(New StorageFile(filePath))
         End Function
@@ -67,11 +74,16 @@ End Namespace
 Namespace Windows.Storage.Streams
 
     Public Interface IRandomAccessStreamWithContentType
+        Inherits IDisposable
     End Interface
 
-    ' What OpenReadAsync read of the file.
+    ' What OpenReadAsync read of the file; closed, it holds nothing.
     Friend Class FileContent
         Implements IRandomAccessStreamWithContentType
         Friend Bytes As Byte()
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Bytes = Nothing
+        End Sub
     End Class
 End Namespace
