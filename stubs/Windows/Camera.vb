@@ -38,11 +38,8 @@ Namespace Windows.Media.Capture
         Implements IDisposable
         Private camera As String
 
-        ' Fails for a camera that is not listed, or whose file can't be opened, as one unplugged since it was listed.
+        ' Fails for a camera whose file can't be opened, as one unplugged since it was listed.
         Public Function InitializeAsync(settings As MediaCaptureInitializationSettings) As Task
-            If Not DeviceInformation.FindAllAsync(DeviceClass.VideoCapture).Result.Any(Function(d) d.Id = settings.VideoDeviceId) Then
-                Throw New InvalidOperationException("no camera " & settings.VideoDeviceId)
-            End If
             File.OpenRead(settings.VideoDeviceId).Dispose()
             camera = settings.VideoDeviceId
             Return Task.CompletedTask
