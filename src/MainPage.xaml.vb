@@ -77,8 +77,7 @@ Partial Public NotInheritable Class MainPage
             ComboBox1.Items.Clear()
             myCamera = Await DeviceInformation.FindAllAsync(DeviceClass.VideoCapture)
             For no As Integer = 0 To myCamera.Count - 1
-                Dim d = myCamera(no)
-                ComboBox1.Items.Add(d.Name)
+                ComboBox1.Items.Add(myCamera(no).Name)
             Next
 
             ' Selecting index 0 raises SelectionChanged, which initializes and previews the
@@ -121,11 +120,9 @@ Partial Public NotInheritable Class MainPage
     Private Async Sub cameraButton_Click(sender As Object, e As RoutedEventArgs) Handles cameraButton.Click
         MediaElement1.Play()
         Dim myAlbum = Await KnownFolders.PicturesLibrary.CreateFolderAsync("myPictureAlbum", CreationCollisionOption.OpenIfExists)
-        Dim a = myAlbum
         ' GenerateUniqueName gives a second shot within the same second a name of its own,
         ' so that it saves too.
-        Dim file = Await a.CreateFileAsync(DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png", CreationCollisionOption.GenerateUniqueName)
-        Dim myfile = file
+        Dim file = Await myAlbum.CreateFileAsync(DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png", CreationCollisionOption.GenerateUniqueName)
         saveImageFileName = DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png"
         Dim ss As New ImageEncodingProperties
         ss.Subtype = "png"
@@ -134,7 +131,7 @@ Partial Public NotInheritable Class MainPage
 
 
         ' myMediaCapture is the instance created for the current camera selection.
-        Await myMediaCapture.CapturePhotoToStorageFileAsync(ss, myfile)
+        Await myMediaCapture.CapturePhotoToStorageFileAsync(ss, file)
 
         ' After a save the album holds at least one photo, so the list can be opened.
         ichiranButton.IsEnabled = True
