@@ -124,14 +124,14 @@ Partial Public NotInheritable Class MainPage
         ' so that it saves too.
         Dim file = Await myAlbum.CreateFileAsync(DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png", CreationCollisionOption.GenerateUniqueName)
         saveImageFileName = DateTime.Now.ToString("yyyy年MM月dd日HH時mm分ss秒") + ".png"
-        Dim ss As New ImageEncodingProperties
-        ss.Subtype = "png"
-        ss.Width = 1024
-        ss.Height = 768
+        Dim imageProperties As New ImageEncodingProperties
+        imageProperties.Subtype = "png"
+        imageProperties.Width = 1024
+        imageProperties.Height = 768
 
 
         ' myMediaCapture is the instance created for the current camera selection.
-        Await myMediaCapture.CapturePhotoToStorageFileAsync(ss, file)
+        Await myMediaCapture.CapturePhotoToStorageFileAsync(imageProperties, file)
 
         ' After a save the album holds at least one photo, so the list can be opened.
         ichiranButton.IsEnabled = True
