@@ -36,15 +36,15 @@ Public NotInheritable Class DataIchiranShowPage : Inherits Page
             Dim files = Await myFolder.GetFilesAsync()
             ' FlipViewで使うためにFilesをプロパティに設定
             myPictureFiles = files
-            Dim listView As New List(Of ImageInfo)()
+            Dim imageList As New List(Of ImageInfo)()
             ' This branch also runs after the last picture is deleted, so the view is cleared.
             If myPictureFiles.Count = 0 Then
                 Dim messageDialog As New MessageDialog("表示するデータはありません。戻ってください。")
                 Await messageDialog.ShowAsync()
-                ' ListViewのItemsSource設定
+                ' FlipViewのItemsSource設定
                 FlipView1.ItemsSource = Nothing
             Else
-                listView.Clear()
+                imageList.Clear()
                 ' Items are added in the same order as myPictureFiles, so the FlipView's
                 ' SelectedIndex also indexes the file to delete.
                 For Each item In myPictureFiles
@@ -53,12 +53,12 @@ Public NotInheritable Class DataIchiranShowPage : Inherits Page
                     Using fileStream = Await item.OpenReadAsync
                         imageBitmap.SetSource(fileStream)
                     End Using
-                    listView.Add(New ImageInfo() With {
+                    imageList.Add(New ImageInfo() With {
                         .画像名 = imageBitmap
                         })
                 Next
-                ' ListViewのItemsSource設定
-                FlipView1.ItemsSource = listView
+                ' FlipViewのItemsSource設定
+                FlipView1.ItemsSource = imageList
             End If
         Catch
         End Try
@@ -74,8 +74,8 @@ Public NotInheritable Class DataIchiranShowPage : Inherits Page
         ' 削除処理
         Await myPictureFiles(FlipView1.SelectedIndex).DeleteAsync()
         ' 削除しましたイベント
-        Dim messageDialog14 As New MessageDialog("削除しました。")
-        Await messageDialog14.ShowAsync()
+        Dim messageDialog As New MessageDialog("削除しました。")
+        Await messageDialog.ShowAsync()
         ' データを再度読み込んで表示更新する。
         DataShow()
     End Sub
